@@ -32,7 +32,7 @@ Public Partial Class MainForm
 		udpClient.EnableBroadcast = True
 		
 		Try
-			udpClient.Send(bufServerName, bufServerName.Length, "255.255.255.255", 9083)
+			udpClient.Send(bufServerName, bufServerName.Length, getBroadcastAddress, 9083)
 		Catch
 		End Try
 		
@@ -175,6 +175,12 @@ Public Partial Class MainForm
 	End Function
 	
 	
+	' Where the start and goodbye broadcasts go: BroadcastAddress, else 255.255.255.255
+	Public Function getBroadcastAddress() As String
+		getBroadcastAddress = If(CStr(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\SendToPCServer", "BroadcastAddress", Nothing)), "255.255.255.255")
+	End Function
+	
+	
 	' Listens for udp packets on port 9084 and then responds with the server name
 	Public  Function udpResponder()
 		While(True)
@@ -206,11 +212,11 @@ Public Partial Class MainForm
 		On Error Resume Next
 		Listener.Stop
 		Listener.Close
-		End
 		Dim bufServerName() As Byte = System.Text.Encoding.ASCII.GetBytes("-" & getServerName)
 		Dim udpClient As New UdpClient()
 		udpClient.EnableBroadcast = True
-		udpClient.Send(bufServerName, bufServerName.Length, "255.255.255.255", 9083)
+		udpClient.Send(bufServerName, bufServerName.Length, getBroadcastAddress, 9083)
+		End
 	End Sub
 	
 	Public Sub RadioButton1CheckedChanged(sender As Object, e As EventArgs)
