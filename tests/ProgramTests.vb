@@ -79,6 +79,22 @@ Public Class ProgramTests
 	End Sub
 
 	<Fact>
+	Public Sub OpenWritesHarmlessFilesToTheTempFolderAndRefusesDangerousOnes()
+		program.Form.RadioButton1CheckedChanged(Nothing, EventArgs.Empty)
+		Dim tag = Guid.NewGuid().ToString("N")
+		For Each name In {tag & ".jse", tag & ".bat"}
+			Assert.Equal(HttpStatusCode.OK, ProgramFixture.Send(name, New Byte() {1}, 5000))
+			Assert.False(File.Exists(Path.Combine(Path.GetTempPath(), name)))
+		Next
+
+		' Mono hands no document to Process.Start here, so this request gets no answer.
+		Dim text = Encoding.ASCII.GetBytes("hello")
+		ProgramFixture.Send(tag & ".txt", text, 2000)
+		Assert.Equal(text, File.ReadAllBytes(Path.Combine(Path.GetTempPath(), tag & ".txt")))
+		File.Delete(Path.Combine(Path.GetTempPath(), tag & ".txt"))
+	End Sub
+
+	<Fact>
 	Public Sub DiscoveryAnswersWithTheDisplayName()
 		Assert.Equal(program.Form.getServerName(), program.StartBroadcast)
 
