@@ -89,10 +89,11 @@ Public Partial Class MainForm
 	
 	
 	Private Shared Sub ListenerCallback(StateObject As IAsyncResult)
+	Dim response As HttpListenerResponse = Nothing
 	Try
 		Dim listener As HttpListener = DirectCast(StateObject.AsyncState, HttpListener)
 		Dim context As HttpListenerContext = listener.EndGetContext(StateObject)
-		Dim response As HttpListenerResponse = context.Response
+		response = context.Response
 
 		Dim strName As String = context.Request.Url.LocalPath
 		strname = strname.Replace("/", "")
@@ -154,7 +155,13 @@ Public Partial Class MainForm
 		response.StatusCode = CInt(HttpStatusCode.OK)
 		response.Close()
 		
-	Catch
+	Catch ex As Exception
+		' A body without the file part, or a file that can't be written or opened: answer with an error, not silence
+		Try
+			response.StatusCode = CInt(If(TypeOf ex Is ArgumentException OrElse TypeOf ex Is FormatException, HttpStatusCode.BadRequest, HttpStatusCode.InternalServerError))
+			response.Close()
+		Catch
+		End Try
 	End Try
 	End Sub
 	

@@ -24,9 +24,9 @@ Public Class ProgramFixture
 		OpenAtStart = Registry.GetValue(UserKey, "Open", Nothing)
 	End Sub
 
-	' Sends a file as a device does; Nothing when no answer comes within the timeout.
-	Public Shared Function Send(name As String, content As Byte(), timeout As Integer) As HttpStatusCode?
-		Dim body = Encoding.ASCII.GetBytes("--Boundary" & vbCrLf & "Content-Disposition: form-data; name=""file""; filename=""" & name & """" & vbCrLf &
+	' Sends a file as a device does (in a part of another name when part is given); Nothing when no answer comes within the timeout.
+	Public Shared Function Send(name As String, content As Byte(), timeout As Integer, Optional part As String = "file") As HttpStatusCode?
+		Dim body = Encoding.ASCII.GetBytes("--Boundary" & vbCrLf & "Content-Disposition: form-data; name=""" & part & """; filename=""" & name & """" & vbCrLf &
 			"Content-Type: application/octet-stream" & vbCrLf & vbCrLf & Convert.ToBase64String(content) & vbCrLf & "--Boundary--" & vbCrLf)
 		Dim request = DirectCast(WebRequest.Create("http://127.0.0.1:9085/" & name), HttpWebRequest)
 		request.Method = "POST"
@@ -41,6 +41,8 @@ Public Class ProgramFixture
 			End Using
 		Catch ex As WebException When ex.Status = WebExceptionStatus.Timeout
 			Return Nothing
+		Catch ex As WebException When ex.Status = WebExceptionStatus.ProtocolError
+			Return DirectCast(ex.Response, HttpWebResponse).StatusCode
 		End Try
 	End Function
 End Class
@@ -76,6 +78,12 @@ Public Class ProgramTests
 
 		Assert.Equal(content, File.ReadAllBytes(Path.Combine(folder, "photo.jpg")))
 		Assert.Equal(New Byte() {7}, File.ReadAllBytes(Path.Combine(folder, "photo(1).jpg")))
+
+		' A body without the file part, or a SaveTo that can't be written, gets an error answer
+		Assert.Equal(HttpStatusCode.BadRequest, ProgramFixture.Send("photo.jpg", content, 5000, "photo"))
+		Registry.SetValue(ProgramFixture.UserKey, "SaveTo", Path.Combine(folder, "missing"))
+		Assert.Equal(HttpStatusCode.InternalServerError, ProgramFixture.Send("photo.jpg", content, 5000))
+		Registry.SetValue(ProgramFixture.UserKey, "SaveTo", folder)
 	End Sub
 
 	<Fact>
@@ -87,7 +95,7 @@ Public Class ProgramTests
 			Assert.False(File.Exists(Path.Combine(Path.GetTempPath(), name)))
 		Next
 
-		' Mono hands no document to Process.Start here, so this request gets no answer.
+		' Mono hands no document to Process.Start here, so this request gets an error answer.
 		Dim text = Encoding.ASCII.GetBytes("hello")
 		ProgramFixture.Send(tag & ".txt", text, 2000)
 		Assert.Equal(text, File.ReadAllBytes(Path.Combine(Path.GetTempPath(), tag & ".txt")))
