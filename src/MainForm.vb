@@ -35,6 +35,7 @@ Public Partial Class MainForm
 			udpClient.Send(bufServerName, bufServerName.Length, getBroadcastAddress, 9083)
 		Catch
 		End Try
+		udpClient.Close()
 		
 		Dim udpResponseThread As New System.Threading.Thread(AddressOf udpResponder)
 		udpResponseThread.IsBackground = True
