@@ -190,13 +190,12 @@ Public Partial Class MainForm
 	
 	
 	' Listens for udp packets on port 9084 and then responds with the server name
-	Public  Function udpResponder()
+	Public  Sub udpResponder()
 		While(True)
 		Try
 			Dim udpListen as new UdpClient(9084)
 			Dim groupEndPoint as new IPEndPoint(IPAddress.Any,9084)
 			Dim bytes() As byte = udpListen.Receive(groupEndPoint)
-			Dim message As String = System.Text.Encoding.ASCII.GetString(Bytes)
 			
 			Dim remoteIP as string = groupEndPoint.Address.ToString()
 			
@@ -214,7 +213,7 @@ Public Partial Class MainForm
 		Catch			
 		End Try
 		End While
-	End Function
+	End Sub
 	
 	Sub MainFormFormClosing(sender As Object, e As FormClosingEventArgs)
 		On Error Resume Next
