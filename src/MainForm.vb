@@ -80,7 +80,7 @@ Public Partial Class MainForm
 		Dim pause As Boolean = False
 		While Not pause
 			Try
-				Dim result As IAsyncResult = listener.BeginGetContext(AddressOf ListenerCallback, listener)
+				Dim result As IAsyncResult = Listener.BeginGetContext(AddressOf ListenerCallback, Listener)
 				result.AsyncWaitHandle.WaitOne()
 			Catch
 				pause = True
@@ -97,7 +97,7 @@ Public Partial Class MainForm
 		response = context.Response
 
 		Dim strName As String = context.Request.Url.LocalPath
-		strname = strname.Replace("/", "")
+		strName = strName.Replace("/", "")
 		strName = Path.GetFileName(strName)
 		
 		Dim myreader As New StreamReader(context.Request.InputStream)
@@ -115,8 +115,8 @@ Public Partial Class MainForm
 		
 
 		Dim openVal As String = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\SendToPCServer", "Open", "")
-		Dim saveval = CStr(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\SendToPCServer", "Save", ""))
-		Dim autosaveval = CStr(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\SendToPCServer", "Autosave", ""))
+		Dim saveVal = CStr(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\SendToPCServer", "Save", ""))
+		Dim autosaveVal = CStr(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\SendToPCServer", "Autosave", ""))
 							
 		If CBool(openVal) Then
 		
