@@ -77,13 +77,13 @@ Public Partial Class MainForm
 	
 	
 	Private Shared Sub ListenerThread()
-		Dim pause As Boolean = False
-		While Not pause
+		Dim stopped As Boolean = False
+		While Not stopped
 			Try
 				Dim result As IAsyncResult = Listener.BeginGetContext(AddressOf ListenerCallback, Listener)
 				result.AsyncWaitHandle.WaitOne()
 			Catch
-				pause = True
+				stopped = True
 			End Try
 		End While
 	End Sub
