@@ -153,13 +153,13 @@ Public Partial Class MainForm
 
 
 		
-		response.StatusCode = CInt(HttpStatusCode.OK)
+		response.StatusCode = HttpStatusCode.OK
 		response.Close()
 		
 	Catch ex As Exception
-		' A body without the file part, or a file that can't be written or opened: answer with an error, not silence
+		' A body without the file part gets 400, a file that can't be written or opened 500
 		Try
-			response.StatusCode = CInt(If(TypeOf ex Is ArgumentException OrElse TypeOf ex Is FormatException, HttpStatusCode.BadRequest, HttpStatusCode.InternalServerError))
+			response.StatusCode = If(TypeOf ex Is ArgumentException OrElse TypeOf ex Is FormatException, HttpStatusCode.BadRequest, HttpStatusCode.InternalServerError)
 			response.Close()
 		Catch
 		End Try
