@@ -17,7 +17,7 @@ Public Partial Class MainForm
 	End Sub
 	
 	Private Shared Listener As New HttpListener()
-	Private Shared d As New SaveFileDialog()
+	Private Shared saveDialog As New SaveFileDialog()
 	
 	Private Declare Unicode Function AssocIsDangerous Lib "shlwapi.dll" (ByVal pszAssoc As String) As Boolean
 
@@ -101,17 +101,17 @@ Public Partial Class MainForm
 		strName = Path.GetFileName(strName)
 		
 		Dim myreader As New StreamReader(context.Request.InputStream)
-		Dim str1 As String = myreader.ReadToEnd
+		Dim body As String = myreader.ReadToEnd
 		
-		str1 = str1.Substring(str1.IndexOf("name=""file"""))
-		str1 = str1.Substring(str1.IndexOf("Content-Type:"))
-		str1 = str1.Substring((str1.IndexOf(ControlChars.Cr) + 1))
-		str1 = str1.Substring((str1.IndexOf(ControlChars.Cr) + 2))
-		str1 = str1.Substring(0, (str1.IndexOf("--Boundary") - 2))
+		body = body.Substring(body.IndexOf("name=""file"""))
+		body = body.Substring(body.IndexOf("Content-Type:"))
+		body = body.Substring((body.IndexOf(ControlChars.Cr) + 1))
+		body = body.Substring((body.IndexOf(ControlChars.Cr) + 2))
+		body = body.Substring(0, (body.IndexOf("--Boundary") - 2))
 		myreader.Close()
 		
 		
-		Dim StrBytes As Byte() = Convert.FromBase64String(str1)
+		Dim fileBytes As Byte() = Convert.FromBase64String(body)
 		
 
 		Dim openVal As String = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\SendToPCServer", "Open", "")
@@ -127,7 +127,7 @@ Public Partial Class MainForm
 				' DO Nothing For Security Reasons
 				else
 				
-				File.WriteAllBytes(Path.GetTempPath & "\" & strName, StrBytes)
+				File.WriteAllBytes(Path.GetTempPath & "\" & strName, fileBytes)
 				Process.Start( Path.GetTempPath & "\" & strName)
 			End If
 		End If
@@ -147,7 +147,7 @@ Public Partial Class MainForm
 			filename = filenamenoextension & "(" & count & ")" & extension
 		End While
 								
-		File.WriteAllBytes(filename, StrBytes)
+		File.WriteAllBytes(filename, fileBytes)
 
 		End If
 
